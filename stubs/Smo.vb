@@ -39,25 +39,25 @@ Namespace Global.Microsoft.SqlServer.Management.Smo
             Get
                 Dim found = SmoApplication.Instances().Where(Function(s) SmoApplication.InstanceName(s) = name).<database>
                 If Not found.Any() Then Throw New Exception("Failed to connect to server " & name & ".")
-                Return found.Select(Function(d) New Database With {.Name = d.@name, .PrimaryFilePath = d.@path, .x = d}).ToList()
+                Return found.Select(Function(d) New Database With {.Name = d.@name, .PrimaryFilePath = d.@path, .Element = d}).ToList()
             End Get
         End Property
     End Class
 
     Public Class Database
         Public Name, PrimaryFilePath As String
-        Friend x As XElement
+        Friend Element As XElement
 
         Public ReadOnly Property FileGroups As List(Of FileGroup)
             Get
-                If Not x.<filegroup>.Any() Then Throw New Exception("Failed to read the files of database " & Name & ".")
-                Return x.<filegroup>.Select(Function(g) New FileGroup With {.Files = g.<file>.Select(Function(f) New DataFile With {.FileName = f.Value}).ToList()}).ToList()
+                If Not Element.<filegroup>.Any() Then Throw New Exception("Failed to read the files of database " & Name & ".")
+                Return Element.<filegroup>.Select(Function(g) New FileGroup With {.Files = g.<file>.Select(Function(f) New DataFile With {.FileName = f.Value}).ToList()}).ToList()
             End Get
         End Property
 
         Public ReadOnly Property LogFiles As List(Of LogFile)
             Get
-                Return x.<log>.Select(Function(f) New LogFile With {.FileName = f.Value}).ToList()
+                Return Element.<log>.Select(Function(f) New LogFile With {.FileName = f.Value}).ToList()
             End Get
         End Property
     End Class
