@@ -7,7 +7,6 @@ Module Module1
 
     Sub Main()
 
-        Dim app As SmoApplication = New SmoApplication
         Dim dt As DataTable
         Dim dr As DataRow
         Dim srv As Server
